@@ -28,6 +28,7 @@ Public Class Form1
             Else
                 MsgBox("Unable to get current version! Please redownload the full game from http://game-downloads.example/")
                 Application.Exit()
+                Exit Sub
             End If
             Dim TheUpdate() As String
 
