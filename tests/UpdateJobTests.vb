@@ -8,8 +8,7 @@ Imports Xunit
 ' Serves, through the update server stand-in, a list with the entries 27 and 28 and their zips.
 Public Class UpdateServerFixture
     Public Sub New()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(folder)
+        Dim folder As String = UpdateJobTests.NewTempFolder()
         File.WriteAllText(Path.Combine(folder, "updates.html"),
             "27/\/\http://game-updates.example/Update_27.zip\/\/\/28/\/\http://game-updates.example/Update_28.zip\/\/\/")
         MakeZip(Path.Combine(folder, "Update_27.zip"), "from27.txt", "27")
@@ -49,7 +48,7 @@ Public Class UpdateJobTests
 
     <Fact>
     Public Sub InstallsTheUpdateOfCurrentVersionPlus27AndCleansUp()
-        Dim game As String = NewGameFolder()
+        Dim game As String = NewTempFolder()
         File.WriteAllText(Path.Combine(game, "CurrentVersion.txt"), "1")
         Assert.Equal(0, RunUpdater(game))
         Assert.Equal("29", File.ReadAllText(Path.Combine(game, "CurrentVersion.txt")))
@@ -61,12 +60,12 @@ Public Class UpdateJobTests
 
     <Fact>
     Public Sub WithoutCurrentVersionSaysSoAndInstallsNothing()
-        Dim game As String = NewGameFolder()
+        Dim game As String = NewTempFolder()
         Assert.Equal(1, RunUpdater(game))
         Assert.Empty(Directory.GetFileSystemEntries(game))
     End Sub
 
-    Private Shared Function NewGameFolder() As String
+    Friend Shared Function NewTempFolder() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function
 
