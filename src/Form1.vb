@@ -37,6 +37,8 @@ Public Class Form1
                     TheUpdate = Split(Update(index), "/\/\")
                 End If
             Next index
+            If TheUpdate Is Nothing Then GoTo StartLauncher
+            If TheUpdate(0).IndexOfAny({"\"c, "/"c}) >= 0 Then Throw New IOException("The update's name " & TheUpdate(0) & " is not a file name.")
 
             Label1.Text = "Downloading Update..."
 
@@ -56,8 +58,11 @@ Public Class Form1
             ar.FileName = VEF
             ar.OpenArchive(FileMode.Open)
             ar.BaseDir = Current & "\Update_" & TheUpdate(0)
-            ar.ExtractFiles("*.*")
-            ar.CloseArchive()
+            Try
+                ar.ExtractFiles("*.*")
+            Finally
+                ar.CloseArchive()
+            End Try
             My.Computer.FileSystem.CopyDirectory(Current & "\Update_" & TheUpdate(0), Current, True)
             If (System.IO.File.Exists(VEF)) Then
                 System.IO.File.Delete(VEF)
@@ -67,6 +72,7 @@ Public Class Form1
                 System.IO.Directory.Delete(Current & "\Update_" & TheUpdate(0), True)
             End If
 
+StartLauncher:
             Dim pWin As New Process()
 
             Try
@@ -80,8 +86,8 @@ Public Class Form1
                 End Try
             End Try
             Application.Exit()
-        Catch
-            MsgBox("Unable to get current version! Please redownload the full game from http://game-downloads.example/")
+        Catch ex As Exception
+            MsgBox("Unable to get current version! Please redownload the full game from http://game-downloads.example/" & vbCrLf & ex.Message)
             Application.Exit()
         End Try
     End Sub

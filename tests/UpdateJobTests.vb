@@ -65,6 +65,14 @@ Public Class UpdateJobTests
         Assert.Empty(Directory.GetFileSystemEntries(game))
     End Sub
 
+    <Fact>
+    Public Sub WhenAlreadyCurrentInstallsNothingAndShowsNoError()
+        Dim game As String = NewTempFolder()
+        File.WriteAllText(Path.Combine(game, "CurrentVersion.txt"), "2")
+        Assert.Equal(0, RunUpdater(game))
+        Assert.Equal({Path.Combine(game, "CurrentVersion.txt")}, Directory.GetFileSystemEntries(game))
+    End Sub
+
     Friend Shared Function NewTempFolder() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function
