@@ -11,7 +11,7 @@ Public Class Form1
     End Sub
 
     Dim CurrentVersion As String
-    Public VEF As String
+    Public UpdateZip As String
     Private Sub DownloadUpdate()
         Try
             Control.CheckForIllegalCrossThreadCalls = False
@@ -42,11 +42,11 @@ Public Class Form1
 
             Label1.Text = "Downloading Update..."
 
-            VEF = Current & "\Update_" & TheUpdate(0) & ".zip"
-            If (System.IO.File.Exists(VEF)) Then
-                System.IO.File.Delete(VEF)
+            UpdateZip = Current & "\Update_" & TheUpdate(0) & ".zip"
+            If (System.IO.File.Exists(UpdateZip)) Then
+                System.IO.File.Delete(UpdateZip)
             End If
-            My.Computer.Network.DownloadFile(TheUpdate(1), VEF)
+            My.Computer.Network.DownloadFile(TheUpdate(1), UpdateZip)
             Label1.Text = "Installing Update..."
 
             If (System.IO.Directory.Exists(Current & "\Update_" & TheUpdate(0))) Then
@@ -55,7 +55,7 @@ Public Class Form1
             System.IO.Directory.CreateDirectory(Current & "\Update_" & TheUpdate(0))
 
 
-            ar.FileName = VEF
+            ar.FileName = UpdateZip
             ar.OpenArchive(FileMode.Open)
             ar.BaseDir = Current & "\Update_" & TheUpdate(0)
             Try
@@ -64,8 +64,8 @@ Public Class Form1
                 ar.CloseArchive()
             End Try
             My.Computer.FileSystem.CopyDirectory(Current & "\Update_" & TheUpdate(0), Current, True)
-            If (System.IO.File.Exists(VEF)) Then
-                System.IO.File.Delete(VEF)
+            If (System.IO.File.Exists(UpdateZip)) Then
+                System.IO.File.Delete(UpdateZip)
             End If
 
             If (System.IO.Directory.Exists(Current & "\Update_" & TheUpdate(0))) Then
